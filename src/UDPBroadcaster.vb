@@ -1,4 +1,3 @@
-Imports Interop
 Imports System.Net
 Imports System.Net.Sockets
 Imports System.Text
