@@ -245,7 +245,7 @@ Namespace DevExpress.XtraEditors
 
         Public Overrides Property EditValue As Object
             Get
-                Return TryCast(MyBase.SelectedItem, ImageComboBoxItem)?.Value
+                Return If(SelectedIndex >= 0, DirectCast(Items(SelectedIndex), ImageComboBoxItem).Value, Nothing)
             End Get
             Set(newValue As Object)
                 Dim index As Integer = -1
