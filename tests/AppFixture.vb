@@ -69,6 +69,18 @@ Public Class AppFixture
     End Sub
 
     ''' <summary>
+    ''' Runs a check with changed settings, then puts the defaults back.
+    ''' </summary>
+    Public Sub WithSettings(change As Action, check As Action)
+        Apply(change)
+        Try
+            check()
+        Finally
+            ResetSettings()
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Raises an output as the page's parser does. A running output goes first, so that a countdown
     ''' latched by an earlier test ends as it does in the program.
     ''' </summary>

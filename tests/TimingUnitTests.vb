@@ -22,18 +22,16 @@ Public Class TimingUnitTests
 
     <Fact>
     Public Sub RunningTimeFromTheUnitGoesToThePageAndTheTimeLabel()
-        app.Apply(Sub() ObneTra.My.Settings.EVBEVELType = 1)
-        Try
-            Using client As New PageClient
-                Receive(DirectCast(app.FormField("EVBEVELController"), EVBEVELControllerClass), SOH & "RT" & STX & "00:01:23.45" & EOT)
-                Dim message = client.WaitFor("runningtime")
-                Assert.Equal(83450.0, CDbl(message("payload")("time")))
-                Assert.Equal("00:01:23.450", CStr(message("payload")("timeString")))
-                Assert.True(AppFixture.WaitUntil(Function() app.OnUi(Function() app.Form.lblEvbevelTime.Text) = "00:01:23.4", 1))
-            End Using
-        Finally
-            app.ResetSettings()
-        End Try
+        app.WithSettings(Sub() ObneTra.My.Settings.EVBEVELType = 1,
+                         Sub()
+                             Using client As New PageClient
+                                 Receive(DirectCast(app.FormField("EVBEVELController"), EVBEVELControllerClass), SOH & "RT" & STX & "00:01:23.45" & EOT)
+                                 Dim message = client.WaitFor("runningtime")
+                                 Assert.Equal(83450.0, CDbl(message("payload")("time")))
+                                 Assert.Equal("00:01:23.450", CStr(message("payload")("timeString")))
+                                 Assert.True(AppFixture.WaitUntil(Function() app.OnUi(Function() app.Form.lblEvbevelTime.Text) = "00:01:23.4", 1))
+                             End Using
+                         End Sub)
     End Sub
 
     <Fact>

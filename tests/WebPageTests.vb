@@ -108,26 +108,24 @@ Public Class WebPageTests
 
     <Fact>
     Public Sub SportInTheBoxClientsGetTheCurrentOutputAsProtobuf()
-        app.Apply(Sub() ObneTra.My.Settings.EnableSITB2 = True)
-        Try
-            Using client As New PageClient("/SITB")
-                Dim rider = AppFixture.Unique("Rider")
-                app.RaiseOutput(New OutputClass With {.startNo = "1234", .rider = rider, .horse = "Horse", .time = "61.37", .totalFaults = "4", .rank = "3"})
-                Dim data As RalriviaSportInTheBoxData = Nothing
-                Assert.True(AppFixture.WaitUntil(Function()
-                                                     Dim bytes As Byte() = Nothing
-                                                     While client.Binaries.TryDequeue(bytes)
-                                                         data = Serializer.Deserialize(Of RalriviaSportInTheBoxData)(New MemoryStream(bytes))
-                                                     End While
-                                                     Return data?.RiderName = rider
-                                                 End Function))
-                Assert.Equal({"Horse", "234", "3", "61.37", "4"}, {data.HorseName, data.Bib, data.Rank, data.Time, data.Faults})
-                Assert.Contains($"rider=""{rider}"" horse=""Horse"" bib=""234""", data.XmlData)
-                Assert.True(AppFixture.WaitUntil(Function() app.OnUi(Function() app.Form.lblSITBStatus.Text) = "SIB Connected (1 client)"))
-            End Using
-        Finally
-            app.ResetSettings()
-        End Try
+        app.WithSettings(Sub() ObneTra.My.Settings.EnableSITB2 = True,
+                         Sub()
+                             Using client As New PageClient("/SITB")
+                                 Dim rider = AppFixture.Unique("Rider")
+                                 app.RaiseOutput(New OutputClass With {.startNo = "1234", .rider = rider, .horse = "Horse", .time = "61.37", .totalFaults = "4", .rank = "3"})
+                                 Dim data As RalriviaSportInTheBoxData = Nothing
+                                 Assert.True(AppFixture.WaitUntil(Function()
+                                                                      Dim bytes As Byte() = Nothing
+                                                                      While client.Binaries.TryDequeue(bytes)
+                                                                          data = Serializer.Deserialize(Of RalriviaSportInTheBoxData)(New MemoryStream(bytes))
+                                                                      End While
+                                                                      Return data?.RiderName = rider
+                                                                  End Function))
+                                 Assert.Equal({"Horse", "234", "3", "61.37", "4"}, {data.HorseName, data.Bib, data.Rank, data.Time, data.Faults})
+                                 Assert.Contains($"rider=""{rider}"" horse=""Horse"" bib=""234""", data.XmlData)
+                                 Assert.True(AppFixture.WaitUntil(Function() app.OnUi(Function() app.Form.lblSITBStatus.Text) = "SIB Connected (1 client)"))
+                             End Using
+                         End Sub)
     End Sub
 
     <Fact>
