@@ -56,10 +56,11 @@ Public Class AppFixture
     End Function
 
     ''' <summary>
-    ''' Changes settings and re-initialises the main window, as Save in the settings dialog does.
+    ''' Changes settings on the UI thread, which reads them on every tick, and re-initialises the main
+    ''' window, as Save in the settings dialog does.
     ''' </summary>
     Public Sub Apply(change As Action)
-        change()
+        OnUi(change)
         CallForm("InitEVBEVEL")
         CallForm("InitSCB")
     End Sub
