@@ -46,8 +46,14 @@ Public Class AppRalriviaClass
         End Get
     End Property
 
+    Private ReadOnly Property Running As Boolean
+        Get
+            Return server IsNot Nothing AndAlso server.IsListening
+        End Get
+    End Property
+
     Private Function SessionCount(path As String) As Integer
-        If server Is Nothing OrElse Not server.IsListening Then Return 0
+        If Not Running Then Return 0
         Return server.WebSocketServices(path).Sessions.Count
     End Function
 
@@ -81,12 +87,12 @@ Public Class AppRalriviaClass
     End Sub
 
     Private Sub SendToPage(type As String, payload As Object)
-        If server Is Nothing OrElse Not server.IsListening Then Return
+        If Not Running Then Return
         server.WebSocketServices("/").Sessions.Broadcast(JsonConvert.SerializeObject(New With {type, payload}))
     End Sub
 
     Public Sub SendSITBData(data As RalriviaSportInTheBoxData)
-        If server Is Nothing OrElse Not server.IsListening Then Return
+        If Not Running Then Return
         Using stream As New MemoryStream
             Serializer.Serialize(stream, data)
             server.WebSocketServices("/SITB").Sessions.Broadcast(stream.ToArray())

@@ -384,7 +384,10 @@ Namespace DevExpress.XtraEditors.Repository
     Public Class RepositoryItem
         Implements ISupportInitialize
 
+        Protected ReadOnly Owner As Control
+
         Public Sub New(owner As Control)
+            Me.Owner = owner
             Appearance = New AppearanceObject(owner)
         End Sub
 
@@ -451,11 +454,8 @@ Namespace DevExpress.XtraEditors.Repository
     Public Class RepositoryItemCheckEdit
         Inherits RepositoryItem
 
-        Private ReadOnly owner As Control
-
         Public Sub New(owner As Control)
             MyBase.New(owner)
-            Me.owner = owner
         End Sub
 
         Public Property Caption As String

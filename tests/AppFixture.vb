@@ -109,7 +109,8 @@ Public Class AppFixture
     End Function
 
     Public Shared Function CountInLog(name As String, text As String) As Integer
-        Return (ReadLog(name).Length - ReadLog(name).Replace(text, "").Length) \ text.Length
+        Dim log = ReadLog(name)
+        Return (log.Length - log.Replace(text, "").Length) \ text.Length
     End Function
 
     Public Shared Function WaitUntil(condition As Func(Of Boolean), Optional seconds As Double = 5) As Boolean
