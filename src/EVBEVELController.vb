@@ -50,9 +50,9 @@ Public Class EVBEVELControllerClass
         Dim message As String = ""
         Dim messageAvailable As Boolean = False
 
-        Dim lastTime As Date = Now
+        Dim lastTime As Date = DateTime.UtcNow
 
-        EVBEVELWatchdogTimestamp = Now
+        EVBEVELWatchdogTimestamp = DateTime.UtcNow
         Do
             SyncLock queueLockObj
                 If sendMessageQueue.Count > 0 Then
@@ -76,11 +76,11 @@ Public Class EVBEVELControllerClass
                 End Try
                 Thread.Sleep(5)
             End If
-            Dim timeSpan As TimeSpan = Now - lastTime
+            Dim timeSpan As TimeSpan = DateTime.UtcNow - lastTime
             ' While this thread runs, the timestamp is refreshed about once a second.
             If timeSpan.TotalSeconds >= 1 Then
-                EVBEVELWatchdogTimestamp = Now
-                lastTime = Now
+                EVBEVELWatchdogTimestamp = DateTime.UtcNow
+                lastTime = DateTime.UtcNow
             End If
         Loop
     End Sub
@@ -299,99 +299,104 @@ Public Class EVBEVELControllerClass
                     sDataBuffer = Mid$(sDataBuffer, cmdStart + 1)
 
                     startChar = InStr(1, sResult, STX)
-                    If startChar = 0 Then Exit While
+                    If startChar = 0 Then Me.Equipestatus = ralriviaChar : Continue While
                     sTRX6 = Mid$(sResult, 1, startChar - 1)
                     ' The text between SOH and STX selects the frame type.
-                    Select Case sTRX6
-                        Case "@ F"
-                            ' This length runs past the end of the payload, and Mid stops at the
-                            ' end, so this takes everything after STX.
-                            sResult = Mid$(sResult, startChar + 1, cmdStart - startChar + 1)
-
-                            ' The first three payload characters are dropped; a payload shorter
-                            ' than three characters throws here.
-                            sResult = sResult.Substring(3)
-                            ' An 11-character time gets a trailing "0" so all times are 12
-                            ' characters wide.
-                            If sResult.Length = 11 Then
-                                sResult = sResult & "0"
-                            End If
-
-                            Dim ea As New EVBEVELRunningTimeEventArgs(sResult)
-                            RaiseEvent EVBEVELRunningTime(Me, ea)
-                        Case "RSSI"
-                            If cmdStart > startChar + 1 Then
-                                sResult = Mid$(sResult, startChar + 1, 2)
-                                ' Two hex digits, so "1F" gives 31; characters that are not hex
-                                ' throw.
-                                Dim Rssi As Integer = Convert.ToInt32(sResult, 16)
-
-                            End If
-                        Case "RVOLT"
-                            If cmdStart > startChar + 1 Then
-                                sResult = Mid$(sResult, startChar + 1, 2)
-                                Dim Volt As Integer = Convert.ToInt32(sResult, 16)
-
-                            End If
-                        Case "EVBEVEL10", "ATUX"
-                            sResult = Mid$(sResult, startChar + 1, cmdStart - startChar + 1)
-                        Case "RT"
-                            sResult = Mid$(sResult, startChar + 1, cmdStart - startChar + 1)
-
-                            Dim ea As New EVBEVELRunningTimeEventArgs(sResult)
-                            RaiseEvent EVBEVELRunningTime(Me, ea)
-                        Case "TRIGGER"
-                            sResult = Mid$(sResult, startChar + 1, cmdStart - startChar + 1)
-
-                            ' A TRIGGER payload must hold nine semicolon-separated fields in this
-                            ' order; fewer fields throw on indexing.
-                            Dim words() As String = sResult.Split(";"c)
-                            Dim ea As New EVBEVELTriggerEventArgs()
-                            ea.sDayTime = words(0)
-                            ea.sNode = words(1)
-                            ea.sRSSI = words(2)
-                            ea.sBattery = words(3)
-                            ea.sResends = words(4)
-                            ea.sTime = words(5)
-                            ea.sLane = words(6)
-                            ea.sRank = words(7)
-                            ea.sLaps = words(8)
-                            RaiseEvent EVBEVELTrigger(Me, ea)
-                        Case Else
-                            ' Headers such as "1 F": three characters ending in " F". The first
-                            ' character becomes the node only for EVBEVELType 2.
-                            If sTRX6.Length = 3 AndAlso sTRX6.Substring(1) = " F" Then
-                                Dim sNode As String = ""
-
-                                Dim ea As New EVBEVELTriggerEventArgs
+                    ' A frame too short for its type, or with fields that do not parse, is dropped
+                    ' here, so the state below is reset and the frames after it are still parsed.
+                    Try
+                        Select Case sTRX6
+                            Case "@ F"
+                                ' This length runs past the end of the payload, and Mid stops at the
+                                ' end, so this takes everything after STX.
                                 sResult = Mid$(sResult, startChar + 1, cmdStart - startChar + 1)
 
+                                ' The first three payload characters are dropped; a payload shorter
+                                ' than three characters throws here.
                                 sResult = sResult.Substring(3)
+                                ' An 11-character time gets a trailing "0" so all times are 12
+                                ' characters wide.
                                 If sResult.Length = 11 Then
                                     sResult = sResult & "0"
-                                ElseIf sResult.Last = " " Then
-                                    sResult = sResult.Substring(0, sResult.Length - 1) & "0"
                                 End If
 
-                                If My.Settings.EVBEVELType = 2 Then
-                                    sNode = sTRX6.Substring(0, 1)
+                                Dim ea As New EVBEVELRunningTimeEventArgs(sResult)
+                                RaiseEvent EVBEVELRunningTime(Me, ea)
+                            Case "RSSI"
+                                If cmdStart > startChar + 1 Then
+                                    sResult = Mid$(sResult, startChar + 1, 2)
+                                    ' Two hex digits, so "1F" gives 31; characters that are not hex
+                                    ' throw.
+                                    Dim Rssi As Integer = Convert.ToInt32(sResult, 16)
+
                                 End If
+                            Case "RVOLT"
+                                If cmdStart > startChar + 1 Then
+                                    sResult = Mid$(sResult, startChar + 1, 2)
+                                    Dim Volt As Integer = Convert.ToInt32(sResult, 16)
 
-                                With ea
-                                    .sDayTime = sResult
-                                    .sNode = sNode
-                                    .sRSSI = ""
-                                    .sBattery = ""
-                                    .sResends = ""
-                                    .sTime = sResult
-                                    .sLane = ""
-                                    .sRank = ""
-                                    .sLaps = ""
-                                End With
+                                End If
+                            Case "EVBEVEL10", "ATUX"
+                                sResult = Mid$(sResult, startChar + 1, cmdStart - startChar + 1)
+                            Case "RT"
+                                sResult = Mid$(sResult, startChar + 1, cmdStart - startChar + 1)
 
+                                Dim ea As New EVBEVELRunningTimeEventArgs(sResult)
+                                RaiseEvent EVBEVELRunningTime(Me, ea)
+                            Case "TRIGGER"
+                                sResult = Mid$(sResult, startChar + 1, cmdStart - startChar + 1)
+
+                                ' A TRIGGER payload must hold nine semicolon-separated fields in this
+                                ' order; fewer fields throw on indexing.
+                                Dim words() As String = sResult.Split(";"c)
+                                Dim ea As New EVBEVELTriggerEventArgs()
+                                ea.sDayTime = words(0)
+                                ea.sNode = words(1)
+                                ea.sRSSI = words(2)
+                                ea.sBattery = words(3)
+                                ea.sResends = words(4)
+                                ea.sTime = words(5)
+                                ea.sLane = words(6)
+                                ea.sRank = words(7)
+                                ea.sLaps = words(8)
                                 RaiseEvent EVBEVELTrigger(Me, ea)
-                            End If
-                    End Select
+                            Case Else
+                                ' Headers such as "1 F": three characters ending in " F". The first
+                                ' character becomes the node only for EVBEVELType 2.
+                                If sTRX6.Length = 3 AndAlso sTRX6.Substring(1) = " F" Then
+                                    Dim sNode As String = ""
+
+                                    Dim ea As New EVBEVELTriggerEventArgs
+                                    sResult = Mid$(sResult, startChar + 1, cmdStart - startChar + 1)
+
+                                    sResult = sResult.Substring(3)
+                                    If sResult.Length = 11 Then
+                                        sResult = sResult & "0"
+                                    ElseIf sResult.Last = " " Then
+                                        sResult = sResult.Substring(0, sResult.Length - 1) & "0"
+                                    End If
+
+                                    If My.Settings.EVBEVELType = 2 Then
+                                        sNode = sTRX6.Substring(0, 1)
+                                    End If
+
+                                    With ea
+                                        .sDayTime = sResult
+                                        .sNode = sNode
+                                        .sRSSI = ""
+                                        .sBattery = ""
+                                        .sResends = ""
+                                        .sTime = sResult
+                                        .sLane = ""
+                                        .sRank = ""
+                                        .sLaps = ""
+                                    End With
+
+                                    RaiseEvent EVBEVELTrigger(Me, ea)
+                                End If
+                        End Select
+                    Catch ex As Exception
+                    End Try
                     Me.Equipestatus = ralriviaChar
                     'STX, mais pas encore de ESC un peu après j'espère
                     If sDataBuffer.Length = 0 Then stillLooking = False

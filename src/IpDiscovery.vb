@@ -67,13 +67,18 @@ Public Class IpDiscovery
 #Region "Listener Core"
     Public Sub StartListeningPing()
         Try
+            ' A socket left by an earlier call is closed before it is replaced.
+            udpListenerPing?.Close()
             LocalIpEndPointPing = New IPEndPoint(IPAddress.Any, udpPortPing)
             udpListenerPing = New UdpClient()
             ' Shared binding lets several sockets, in this or other processes, use the same port.
             udpListenerPing.ExclusiveAddressUse = False
             udpListenerPing.Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True)
+            ' BroadcastPingRequest sends its subnet broadcasts on this socket while it listens.
+            udpListenerPing.Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.Broadcast, True)
 
-            ' If binding fails, the Catch leaves ListeningPing False and no thread is started.
+            ' If binding fails, the Catch closes the socket, leaves ListeningPing False and starts no
+            ' thread.
             udpListenerPing.Client.Bind(LocalIpEndPointPing)
 
             ThreadReceivePing = New Thread(AddressOf ReceiveMessagesPing)
@@ -84,6 +89,7 @@ Public Class IpDiscovery
 
 
         Catch ex As Exception
+            udpListenerPing?.Close()
         End Try
     End Sub
 

@@ -1,7 +1,8 @@
 Module WatchdogModule
     ' Watchdog
-    Public UIWatchdogTimestamp As DateTime = Now
-    Public EVBEVELWatchdogTimestamp As DateTime = Now
+    ' In UTC, so that a daylight-saving change of the local clock is no outage.
+    Public UIWatchdogTimestamp As DateTime = DateTime.UtcNow
+    Public EVBEVELWatchdogTimestamp As DateTime = DateTime.UtcNow
 
     Dim threadWatchdog As Threading.Thread
 
@@ -24,7 +25,7 @@ Module WatchdogModule
             ' after the last update.
             Threading.Thread.Sleep(1000)
 
-            ts = Now - UIWatchdogTimestamp
+            ts = DateTime.UtcNow - UIWatchdogTimestamp
             If ts.TotalSeconds > 5 Then
                 ' Logs once per outage. The flag resets when the timestamp is refreshed, so the
                 ' next outage logs again.
@@ -37,7 +38,7 @@ Module WatchdogModule
                 UIWatchdogTimedOut = False
             End If
 
-            ts = Now - EVBEVELWatchdogTimestamp
+            ts = DateTime.UtcNow - EVBEVELWatchdogTimestamp
             If ts.TotalSeconds > 5 Then
                 If Not EVBEVELWatchdogTimedOut Then
                     GlobalEventHandler.ilog.Error("EVBEVEL Watchdog timeout")

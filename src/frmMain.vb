@@ -85,7 +85,7 @@ Public Class frmMain
         AddHandler EVBEVELController.EVBEVELTrigger, AddressOf HandleEVBEVEL_Trigger
 
         ' Start the Watchdog
-        WatchdogModule.UIWatchdogTimestamp = Now
+        WatchdogModule.UIWatchdogTimestamp = DateTime.UtcNow
         WatchdogModule.StartWatchdog()
         ' The watchdog timestamp is refreshed only by this UI-thread timer, so it stops advancing
         ' if the message loop is blocked.
@@ -133,12 +133,14 @@ Public Class frmMain
             Try
 
                 ' The timer is disabled during the send so calls cannot overlap. It exists only
-                ' while SITB is enabled, firing every 5 s.
+                ' while SITB is enabled, firing every 5 s. Finally starts it again even after a
+                ' failed send.
                 TimerPing.Enabled = False
                 IpDiscoverer?.SendMyAddress()
-                TimerPing.Enabled = True
             Catch ex As Exception
 
+            Finally
+                TimerPing?.Start()
             End Try
 
         End If
@@ -976,9 +978,10 @@ Public Class frmMain
         Dim SmallTime1 As String = ""
 
         ' Milliseconds are printed as three digits. The tenths digit below is floored, not
-        ' rounded, so 7.25 gives "7.2".
+        ' rounded, so 7.25 gives "7.2". It is taken in Decimal, so that 45.3 gives "45.3" and not
+        ' the "45.2" that the binary fraction 0.29999 would give.
         SmallTime = ((dTime - Math.Floor(dTime)) * 1000).ToString("000")
-        SmallTime1 = (Math.Floor((dTime - Math.Floor(dTime)) * 10)).ToString("0")
+        SmallTime1 = (Math.Floor((CDec(dTime) - Math.Floor(CDec(dTime))) * 10)).ToString("0")
 
         If SecondTime = " 0" Then SecondTime = "  "
 
@@ -1061,8 +1064,10 @@ Public Class frmMain
 
         IpDiscoverer.StopListeningPing()
 
-        ' One final Black-mode frame is sent so the board is left dark.
+        ' One final Black-mode frame is sent so the board is left dark. The Galactica reset goes
+        ' out only when clearinterval is zero, so it is set to zero for this frame.
         setSelectedSCB(SCB_BLACK)
+        clearinterval = 0
         SendToSCB()
     End Sub
 
@@ -1095,7 +1100,7 @@ Public Class frmMain
     End Sub
 
     Private Sub timerWatchdog_Tick(sender As Object, e As EventArgs) Handles timerWatchdog.Tick
-        WatchdogModule.UIWatchdogTimestamp = Now
+        WatchdogModule.UIWatchdogTimestamp = DateTime.UtcNow
     End Sub
 
     ''' <summary>

@@ -104,17 +104,17 @@ Public Class MainWindowTests
         app.OnUi(Sub() app.Form.timerWatchdog.Stop())
         Try
             Dim before = AppFixture.CountInLog("RalriviaEVBEVELConnectorError.log", Timeout)
-            WatchdogModule.UIWatchdogTimestamp = Now.AddSeconds(-10)
+            WatchdogModule.UIWatchdogTimestamp = DateTime.UtcNow.AddSeconds(-10)
             Assert.True(AppFixture.WaitUntil(Function() AppFixture.CountInLog("RalriviaEVBEVELConnectorError.log", Timeout) = before + 1, 3))
             Thread.Sleep(2500)
             Assert.Equal(before + 1, AppFixture.CountInLog("RalriviaEVBEVELConnectorError.log", Timeout))
 
-            WatchdogModule.UIWatchdogTimestamp = Now
+            WatchdogModule.UIWatchdogTimestamp = DateTime.UtcNow
             Thread.Sleep(1500)
-            WatchdogModule.UIWatchdogTimestamp = Now.AddSeconds(-10)
+            WatchdogModule.UIWatchdogTimestamp = DateTime.UtcNow.AddSeconds(-10)
             Assert.True(AppFixture.WaitUntil(Function() AppFixture.CountInLog("RalriviaEVBEVELConnectorError.log", Timeout) = before + 2, 3))
         Finally
-            WatchdogModule.UIWatchdogTimestamp = Now
+            WatchdogModule.UIWatchdogTimestamp = DateTime.UtcNow
             app.OnUi(Sub() app.Form.timerWatchdog.Start())
         End Try
     End Sub

@@ -69,6 +69,14 @@ Public Class TimingUnitTests
     End Sub
 
     <Fact>
+    Public Sub MalformedFramesAreDroppedAndTheNextFrameIsParsed()
+        Receive(SOH & "TRIGGER" & STX & "12:00:00.000;3" & EOT & SOH & "RSSI" & STX & "zz" & EOT & SOH & "@ F" & STX & "1" & EOT &
+                SOH & "RT" & STX & "00:02:00.000" & EOT)
+        Assert.Equal({"00:02:00.000"}, times.ToArray())
+        Assert.Empty(triggers)
+    End Sub
+
+    <Fact>
     Public Sub NodeFramesNameTheNodeOnlyForEvbevel9()
         Try
             app.OnUi(Sub() ObneTra.My.Settings.EVBEVELType = 2)
