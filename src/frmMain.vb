@@ -38,7 +38,7 @@ Public Class frmMain
     Public IpDiscoverer As New IpDiscovery
 
     ''' <summary>
-    ''' These values match the mode numbers in SendToSCB's Select Case.
+    ''' The board modes that the Online, Daytime and Black buttons select.
     ''' </summary>
     Private Const SCB_ONLINE As Integer = 1
     Private Const SCB_DAYTIME As Integer = 2
@@ -189,7 +189,7 @@ Public Class frmMain
     End Sub
 
     Private Sub InitSCB()
-        If My.Settings.SCBType <> 0 Then
+        If My.Settings.SCBType <> ScbControllerClass.SCB_None Then
             OpeningSCB = True
 
             If My.Settings.SCBSerialPort = "None" Then
@@ -213,18 +213,18 @@ Public Class frmMain
         End If
 
         Select Case (My.Settings.SCBType)
-            Case 0
+            Case ScbControllerClass.SCB_None
                 lblSCBType.Text = "None"
-            Case 1
+            Case ScbControllerClass.SCB_2Rows
                 lblSCBType.Text = "2 Rows SCB"
-            Case 2
+            Case ScbControllerClass.SCB_Gemini
                 lblSCBType.Text = "Gemini"
                 timerResendScb2.Stop()
-            Case 3
+            Case ScbControllerClass.SCB_Galactica
                 lblSCBType.Text = "Galactica"
-            Case 4
+            Case ScbControllerClass.SCB_Alge
                 lblSCBType.Text = "None"
-            Case 5
+            Case ScbControllerClass.SCB_1Row6Digits
                 lblSCBType.Text = "1 Row 6D"
                 timerResendScb2.Stop()
 
@@ -373,11 +373,11 @@ Public Class frmMain
 
         Try
             Select Case (My.Settings.SCBType)
-                Case 0
-                Case 1
-                Case 2
-                Case 3
-                Case 4
+                Case ScbControllerClass.SCB_None
+                Case ScbControllerClass.SCB_2Rows
+                Case ScbControllerClass.SCB_Gemini
+                Case ScbControllerClass.SCB_Galactica
+                Case ScbControllerClass.SCB_Alge
 
             End Select
             panelScbType.ContentImage = ImageCollection2.Images.Item(2)
@@ -386,7 +386,7 @@ Public Class frmMain
         End Try
 
 
-        If My.Settings.SCBType <> 0 Then
+        If My.Settings.SCBType <> ScbControllerClass.SCB_None Then
 
             ' Empty or "None" port names are skipped, so no reopen is attempted without a port.
             If String.IsNullOrWhiteSpace(My.Settings.SCBSerialPort) = False Then
@@ -478,24 +478,24 @@ Public Class frmMain
 
         Select Case (SCBOutputSelected)
 
-            Case 1 'Scoreboard online
+            Case SCB_ONLINE
                 scb1 = GetOnlineSCBRow(1)
                 scb2 = GetOnlineSCBRow(2)
-            Case 2 'Daytime
+            Case SCB_DAYTIME
                 ' The Daytime row is the first eight characters of EvbevelRT, so "14:03:07.2" gives "
                 ' 14:03:07 ". Until a time arrives, EvbevelRT is "No Time" and that text is shown.
                 scb1 = "   " & Mid(EvbevelRT, 1, 8) & " "
                 scb2 = "            "
-            Case 3 'Blackout
+            Case SCB_BLACK
                 scb1 = "            "
                 scb2 = "            "
         End Select
 
         Select Case (My.Settings.SCBType)
 
-            Case 3
+            Case ScbControllerClass.SCB_Galactica
                 Select Case SCBOutputSelected
-                    Case 1 'Online
+                    Case SCB_ONLINE
                         Dim trimmedString As String = ""
                         ' The codes below replace the faults with a status word. The board time is
                         ' cleared only once while such codes persist, and oldTime is reset so the
@@ -606,9 +606,9 @@ Public Class frmMain
 
                         Exit Select
 
-                    Case 2 'Daytime
+                    Case SCB_DAYTIME
                         SCBController.SendGalacticaTime(Mid(EvbevelRT, 1, 8) & " ")
-                    Case 3 'Nightime
+                    Case SCB_BLACK
                         If clearinterval = 0 Then 'Galactica gets stuck with some text. Send a SCB Reset every x second
                             SCBController.ClearGalacticaScb()
                             isRankClear = True
@@ -623,7 +623,7 @@ Public Class frmMain
 
                 Exit Select
 
-            Case 1, 2
+            Case ScbControllerClass.SCB_2Rows, ScbControllerClass.SCB_Gemini
                 ' Rows are sent only when they change. Each send restarts that row's 3 s resend
                 ' timer, which then repeats the unchanged row every 3 s.
                 If oldScbRow1 <> scb1 Then
@@ -639,7 +639,7 @@ Public Class frmMain
                     timerResendScb2.Start()
                 End If
 
-            Case 5
+            Case ScbControllerClass.SCB_1Row6Digits
                 If oldScbRow1 <> scb1 Then
                     SCBController.SendScoreboard(scb1, 1)
                     oldScbRow1 = scb1
@@ -661,9 +661,9 @@ Public Class frmMain
         End If
 
 
-        If My.Settings.SCBType = 2 OrElse My.Settings.SCBType = 3 Then
+        If My.Settings.SCBType = ScbControllerClass.SCB_Gemini OrElse My.Settings.SCBType = ScbControllerClass.SCB_Galactica Then
 
-            If My.Settings.SCBType = 3 Then
+            If My.Settings.SCBType = ScbControllerClass.SCB_Galactica Then
                 Dim GalacticaName As String = $"- {AppRalrivia.Output.startNo} - {AppRalrivia.Output.horse} / {AppRalrivia.Output.rider}"
 
                 Dim stringLength As Integer = GalacticaName.Length
@@ -814,7 +814,7 @@ Public Class frmMain
                 sCountdown = sCountdown.PadLeft(2, " ")
 
                 If Row = 1 Then
-                    If My.Settings.SCBType = 5 Then
+                    If My.Settings.SCBType = ScbControllerClass.SCB_1Row6Digits Then
                         startNo = startNo.Trim
                         startNo = startNo.PadRight(3, " ")
                         ' The 6D layout needs exactly three characters, so Substring(0,2) and
@@ -831,7 +831,7 @@ Public Class frmMain
                     Dim sTimeString As String = DecimalToTimeString(Convert.ToDouble(Seconds))
 
                     If Output.running Then
-                        If My.Settings.SCBType = 5 Then
+                        If My.Settings.SCBType = ScbControllerClass.SCB_1Row6Digits Then
                             Faults = Faults.Trim
                             Faults = Faults.PadRight(3, " ")
                             RowStr = "   " & Faults & Mid(sTimeString, 1, 5) & " "
@@ -845,7 +845,7 @@ Public Class frmMain
                         ' first after each finish.
                         ResultTick = 0
                     Else
-                        If My.Settings.SCBType = 5 Then
+                        If My.Settings.SCBType = ScbControllerClass.SCB_1Row6Digits Then
                             If Seconds = 0 Then
                                 RowStr = "   " & startNo.Substring(0, 2) & " " & startNo.Substring(2, 1) & "0.0  "
                             Else
@@ -1013,7 +1013,7 @@ Public Class frmMain
     ''' mode changes only on check.
     ''' </summary>
     Private Sub chkSCBOnline_CheckedChanged(sender As Object, e As EventArgs) Handles chkSCBOnline.CheckedChanged
-        If My.Settings.SCBType = 3 Then
+        If My.Settings.SCBType = ScbControllerClass.SCB_Galactica Then
             SCBController.ClearGalacticaScb()
             isRankClear = True
         End If
@@ -1022,7 +1022,7 @@ Public Class frmMain
     End Sub
 
     Private Sub chkSCBDaytime_CheckedChanged(sender As Object, e As EventArgs) Handles chkSCBDaytime.CheckedChanged
-        If My.Settings.SCBType = 3 Then
+        If My.Settings.SCBType = ScbControllerClass.SCB_Galactica Then
             SCBController.ClearGalacticaScb()
             isRankClear = True
         End If
@@ -1032,7 +1032,7 @@ Public Class frmMain
 
     Private Sub chkSCBBlack_CheckedChanged(sender As Object, e As EventArgs) Handles chkSCBBlack.CheckedChanged
 
-        If My.Settings.SCBType = 3 Then
+        If My.Settings.SCBType = ScbControllerClass.SCB_Galactica Then
             SCBController.ClearGalacticaScb()
             isRankClear = True
         End If

@@ -17,27 +17,27 @@ Public Class frmSettings
         Dim SCBType As New DevExpress.XtraEditors.Controls.ImageComboBoxItem
         SCBType.Description = "None"
         SCBType.ImageIndex = -1
-        SCBType.Value = 0
+        SCBType.Value = ScbControllerClass.SCB_None
         cmbSCBType.Properties.Items.Add(SCBType)
         SCBType = New DevExpress.XtraEditors.Controls.ImageComboBoxItem
         SCBType.Description = "2 Rows Scoreboard"
         SCBType.ImageIndex = 0
-        SCBType.Value = 1
+        SCBType.Value = ScbControllerClass.SCB_2Rows
         cmbSCBType.Properties.Items.Add(SCBType)
         SCBType = New DevExpress.XtraEditors.Controls.ImageComboBoxItem
         SCBType.Description = "Gemini"
         SCBType.ImageIndex = 1
-        SCBType.Value = 2
+        SCBType.Value = ScbControllerClass.SCB_Gemini
         cmbSCBType.Properties.Items.Add(SCBType)
         SCBType = New DevExpress.XtraEditors.Controls.ImageComboBoxItem
         SCBType.Description = "Galactica"
         SCBType.ImageIndex = -1
-        SCBType.Value = 3
+        SCBType.Value = ScbControllerClass.SCB_Galactica
         cmbSCBType.Properties.Items.Add(SCBType)
         SCBType = New DevExpress.XtraEditors.Controls.ImageComboBoxItem
         SCBType.Description = "1 Row, 6 Digit Scoreboard"
         SCBType.ImageIndex = -1
-        SCBType.Value = 5
+        SCBType.Value = ScbControllerClass.SCB_1Row6Digits
         cmbSCBType.Properties.Items.Add(SCBType)
     End Sub
 
