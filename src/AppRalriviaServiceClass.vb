@@ -116,7 +116,7 @@ Public Class AppRalriviaServiceClass
                 If String.IsNullOrWhiteSpace(Output.previousTime) Then
                     ' The summary names the start number, rider and horse stored before this
                     ' message, because the stored values are only updated after this block.
-                    ilogTimekeeping.Info(String.Format("Results ({8}), {5}, {6}{7}Rank: {0}, Phase 1 Time: {1}, Faults: {2}, Fence faults: {3}, Time faults: {4}", rank, Output.time, Output.faults, Output.fenceFaults, Output.timeFaults, oldRider, oldHorse, Environment.NewLine, (oldStartNo)))
+                    ilogTimekeeping.Info(String.Format("Results ({8}), {5}, {6}{7}Rank: {0}, Phase 1 Time: {1}, Faults: {2}, Fence faults: {3}, Time faults: {4}", rank, Output.time, Output.faults, Output.fenceFaults, Output.timeFaults, oldRider, oldHorse, Environment.NewLine, oldStartNo))
 
                     pargs.Message = "Summary result:"
                     GlobalEventManager.RaisePrintEvent(pargs)
@@ -133,7 +133,7 @@ Public Class AppRalriviaServiceClass
                     GlobalEventManager.RaisePrintEvent(New PrintEventArgs)
                     GlobalEventManager.RaisePrintEvent(New PrintEventArgs)
                 Else
-                    ilogTimekeeping.Info(String.Format("Results ({9}), {6}, {7}{8}Rank: {0}, Phase 2 Time: {1}, Phase 1 time: {5}, Faults: {2}, Fence faults: {3}, Time faults: {4}", rank, Output.time, Output.faults, Output.fenceFaults, Output.timeFaults, Output.previousTime, oldRider, oldHorse, Environment.NewLine, (oldStartNo)))
+                    ilogTimekeeping.Info(String.Format("Results ({9}), {6}, {7}{8}Rank: {0}, Phase 2 Time: {1}, Phase 1 time: {5}, Faults: {2}, Fence faults: {3}, Time faults: {4}", rank, Output.time, Output.faults, Output.fenceFaults, Output.timeFaults, Output.previousTime, oldRider, oldHorse, Environment.NewLine, oldStartNo))
                     pargs.Message = "Summary result:"
                     GlobalEventManager.RaisePrintEvent(pargs)
                     pargs = New PrintEventArgs

@@ -128,7 +128,6 @@ Public Class EVBEVELControllerClass
             If InStr(txt, "COM") = 0 Then
                 Return False
             End If
-            Dim l As Integer = txt.Length - InStr(txt, ")")
             Dim i As Integer = InStrRev(txt, "(COM") + 1
             Dim cc As Integer = InStr(txt, ")") - i
 

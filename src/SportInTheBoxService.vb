@@ -181,7 +181,6 @@ Public Class ScbControllerClass
             End If
 
             ' figure out com-port
-            Dim fEnd As Integer = port.Length - InStr(port, ")")
             Dim fStart As Integer = InStrRev(port, "(COM") + 1
             Dim fLen As Integer = InStr(port, ")") - fStart
             Dim comPort As String = Mid(port, fStart, fLen)

@@ -31,7 +31,7 @@ Public Class UdpBroadcaster
                                     ' addresses contribute, and each supplies that address's mask.
                                     If LoopIP.Equals(UnicastAddressPiece.Address) Then
                                         Try
-                                            broadcastAddresses.Add(GetBroadcastAddress(LoopIP, CType(UnicastAddressPiece, System.Net.NetworkInformation.UnicastIPAddressInformation).IPv4Mask))
+                                            broadcastAddresses.Add(GetBroadcastAddress(LoopIP, UnicastAddressPiece.IPv4Mask))
                                         Catch ex As Exception
                                         End Try
                                     End If
@@ -68,7 +68,6 @@ Public Class UdpBroadcaster
     Public Sub SendRegoRunningTime(ByVal data As String)
 
         Try
-            Dim RegoData As String = data
             Dim UdpClientRego = New Sockets.UdpClient
             UdpClientRego.ExclusiveAddressUse = False
             UdpClientRego.Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True)
@@ -80,7 +79,7 @@ Public Class UdpBroadcaster
             SyncLock BroadcastLock
                 For Each Address In broadcastAddresses
                     Try
-                        UdpClientRego.Send(Encoding.UTF8.GetBytes(RegoData), Encoding.UTF8.GetByteCount(RegoData), New IPEndPoint(Address, RegoPort))
+                        UdpClientRego.Send(Encoding.UTF8.GetBytes(data), Encoding.UTF8.GetByteCount(data), New IPEndPoint(Address, RegoPort))
                     Catch ex As Exception
                     End Try
                 Next
@@ -88,7 +87,7 @@ Public Class UdpBroadcaster
                 Try
                     ' The limited broadcast goes out even when the list is empty, so receivers on
                     ' a listed subnet may get each update twice.
-                    UdpClientRego.Send(Encoding.UTF8.GetBytes(RegoData), Encoding.UTF8.GetByteCount(RegoData), New IPEndPoint(IPAddress.Broadcast, RegoPort))
+                    UdpClientRego.Send(Encoding.UTF8.GetBytes(data), Encoding.UTF8.GetByteCount(data), New IPEndPoint(IPAddress.Broadcast, RegoPort))
                 Catch ex As Exception
                 End Try
             End SyncLock

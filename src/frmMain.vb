@@ -751,11 +751,6 @@ Public Class frmMain
             Else
                 ilog.Error("ERROR: startNo was nothing")
             End If
-            Dim isRunning = Output.running
-            Dim rt As String
-            If Output.time IsNot Nothing Then
-                rt = Output.time
-            End If
 
             Dim Faults As String = ""
             If Output.totalFaults IsNot Nothing Then
@@ -962,39 +957,36 @@ Public Class frmMain
 
         ' The leading field is dTime / 100 and is blanked when it is zero, so any time under 100
         ' seconds gets two spaces there.
-        Dim SecondTime As String = Math.Floor(dTime / 100).ToString("N0").PadLeft(2, " "c)
-        Dim SecondTime2 As String = Math.Floor(dTime).ToString
-        Dim FirstTime As String
+        Dim HundredsOfSeconds As String = Math.Floor(dTime / 100).ToString("N0").PadLeft(2, " "c)
+        Dim WholeSeconds As String = Math.Floor(dTime).ToString
+        Dim SecondsBelowHundred As String
 
         ' From 100 seconds up, the lower field is zero-padded, so a remainder of 5 prints "05".
         ' Below 100 it is space-padded.
         If dTime >= 100 Then
-            FirstTime = Math.Floor(dTime Mod (100)).ToString("N0").PadLeft(2, "0"c)
+            SecondsBelowHundred = Math.Floor(dTime Mod (100)).ToString("N0").PadLeft(2, "0"c)
         Else
-            FirstTime = Math.Floor(dTime Mod (100)).ToString("N0").PadLeft(2, " "c)
+            SecondsBelowHundred = Math.Floor(dTime Mod (100)).ToString("N0").PadLeft(2, " "c)
         End If
-
-        Dim SmallTime As String = ((dTime - Math.Floor(dTime)) * 100).ToString("N0").PadRight(3, " "c)
-        Dim SmallTime1 As String = ""
 
         ' Milliseconds are printed as three digits. The tenths digit below is floored, not
         ' rounded, so 7.25 gives "7.2". It is taken in Decimal, so that 45.3 gives "45.3" and not
         ' the "45.2" that the binary fraction 0.29999 would give.
-        SmallTime = ((dTime - Math.Floor(dTime)) * 1000).ToString("000")
-        SmallTime1 = (Math.Floor((CDec(dTime) - Math.Floor(CDec(dTime))) * 10)).ToString("0")
+        Dim Milliseconds As String = ((dTime - Math.Floor(dTime)) * 1000).ToString("000")
+        Dim Tenths As String = (Math.Floor((CDec(dTime) - Math.Floor(CDec(dTime))) * 10)).ToString("0")
 
-        If SecondTime = " 0" Then SecondTime = "  "
+        If HundredsOfSeconds = " 0" Then HundredsOfSeconds = "  "
 
         If UseSemiColon Then
-            Return SecondTime & ":" & FirstTime & "." & SmallTime
+            Return HundredsOfSeconds & ":" & SecondsBelowHundred & "." & Milliseconds
         ElseIf UseWhitespace Then
-            Return SecondTime & " " & FirstTime & "." & SmallTime
+            Return HundredsOfSeconds & " " & SecondsBelowHundred & "." & Milliseconds
 
         Else
             If OnlyTenths Then
-                Return SecondTime2 & "." & SmallTime1
+                Return WholeSeconds & "." & Tenths
             Else
-                Return SecondTime2 & "." & Mid(SmallTime, 1, 2)
+                Return WholeSeconds & "." & Mid(Milliseconds, 1, 2)
             End If
 
         End If
@@ -1145,7 +1137,6 @@ Public Class frmMain
                 If Output.startNo IsNot Nothing Then
                     startNo = Trim(Output.startNo)
                 End If
-                Dim isRunning = Output.running
                 Dim rt As String = ""
                 If Output.time IsNot Nothing Then
                     rt = Output.time
