@@ -193,11 +193,11 @@ Public Class AppRalriviaServiceClass
             Dim listChildren As List(Of JToken) = item.Children.ToList()
             ' An array element that is not an object fails the cast and ends the scan.
             For Each child As JObject In listChildren
-                Dim jtck As JToken = Nothing
-                child.TryGetValue("id", jtck)
-                ' A child without an id leaves jtck Nothing, and the exception ends the whole
+                Dim idToken As JToken = Nothing
+                child.TryGetValue("id", idToken)
+                ' A child without an id leaves idToken Nothing, and the exception ends the whole
                 ' scan.
-                If jtck.ToString = CurrentID Then
+                If idToken.ToString = CurrentID Then
                     Dim Res As ResultClass = child.ToObject(Of ResultClass)()
                     GlobalEventManager.RaiseResultEvent(New ResultEventArgs(Res))
                     ' Only the first matching entry is raised.

@@ -5,7 +5,7 @@ Imports System.Threading
 
 Public Class EVBEVELControllerClass
     Private WithEvents serialPort As New SerialPort()
-    Private Equipestatus As Int32 = ralriviaChar
+    Private parseState As Int32 = ralriviaChar
     Const ralriviaChar As Int32 = 1
     Const ralriviaSOH As Int32 = 2
     Const ralriviaESC As Int32 = 3
@@ -269,46 +269,46 @@ Public Class EVBEVELControllerClass
     Private Sub ParseBuffer()
         Dim endchar As Long
         Dim startChar As Int64
-        Dim sTRX6 As String
+        Dim sHeader As String
         Dim sResult As String
         Dim c As String
-        Dim cmdStart As Long
+        Dim cmdEnd As Long
         Dim stillLooking As Boolean = True
         While stillLooking
-            Select Case Me.Equipestatus
+            Select Case Me.parseState
                 Case ralriviaChar
                     c = Mid$(sDataBuffer, 1, 1)
                     sDataBuffer = Mid$(sDataBuffer, 2)
                     If (c = SOH) Then
-                        Me.Equipestatus = ralriviaSOH
+                        Me.parseState = ralriviaSOH
                     ElseIf (c = ESC) Then
-                        Me.Equipestatus = ralriviaESC
+                        Me.parseState = ralriviaESC
                     End If
                     If sDataBuffer.Length = 0 Then stillLooking = False
                 Case ralriviaSOH
 
                     ' on collecte jusqu'à EOT
-                    cmdStart = InStr(1, sDataBuffer, EOT)
-                    If cmdStart = 0 Then
+                    cmdEnd = InStr(1, sDataBuffer, EOT)
+                    If cmdEnd = 0 Then
                         stillLooking = False
                         Exit Sub
                     End If
 
-                    sResult = Mid$(sDataBuffer, 1, cmdStart - 1)
-                    sDataBuffer = Mid$(sDataBuffer, cmdStart + 1)
+                    sResult = Mid$(sDataBuffer, 1, cmdEnd - 1)
+                    sDataBuffer = Mid$(sDataBuffer, cmdEnd + 1)
 
                     startChar = InStr(1, sResult, STX)
-                    If startChar = 0 Then Me.Equipestatus = ralriviaChar : Continue While
-                    sTRX6 = Mid$(sResult, 1, startChar - 1)
+                    If startChar = 0 Then Me.parseState = ralriviaChar : Continue While
+                    sHeader = Mid$(sResult, 1, startChar - 1)
                     ' The text between SOH and STX selects the frame type.
                     ' A frame too short for its type, or with fields that do not parse, is dropped
                     ' here, so the state below is reset and the frames after it are still parsed.
                     Try
-                        Select Case sTRX6
+                        Select Case sHeader
                             Case "@ F"
                                 ' This length runs past the end of the payload, and Mid stops at the
                                 ' end, so this takes everything after STX.
-                                sResult = Mid$(sResult, startChar + 1, cmdStart - startChar + 1)
+                                sResult = Mid$(sResult, startChar + 1, cmdEnd - startChar + 1)
 
                                 ' The first three payload characters are dropped; a payload shorter
                                 ' than three characters throws here.
@@ -322,7 +322,7 @@ Public Class EVBEVELControllerClass
                                 Dim ea As New EVBEVELRunningTimeEventArgs(sResult)
                                 RaiseEvent EVBEVELRunningTime(Me, ea)
                             Case "RSSI"
-                                If cmdStart > startChar + 1 Then
+                                If cmdEnd > startChar + 1 Then
                                     sResult = Mid$(sResult, startChar + 1, 2)
                                     ' Two hex digits, so "1F" gives 31; characters that are not hex
                                     ' throw.
@@ -330,20 +330,20 @@ Public Class EVBEVELControllerClass
 
                                 End If
                             Case "RVOLT"
-                                If cmdStart > startChar + 1 Then
+                                If cmdEnd > startChar + 1 Then
                                     sResult = Mid$(sResult, startChar + 1, 2)
                                     Dim Volt As Integer = Convert.ToInt32(sResult, 16)
 
                                 End If
                             Case "EVBEVEL10", "ATUX"
-                                sResult = Mid$(sResult, startChar + 1, cmdStart - startChar + 1)
+                                sResult = Mid$(sResult, startChar + 1, cmdEnd - startChar + 1)
                             Case "RT"
-                                sResult = Mid$(sResult, startChar + 1, cmdStart - startChar + 1)
+                                sResult = Mid$(sResult, startChar + 1, cmdEnd - startChar + 1)
 
                                 Dim ea As New EVBEVELRunningTimeEventArgs(sResult)
                                 RaiseEvent EVBEVELRunningTime(Me, ea)
                             Case "TRIGGER"
-                                sResult = Mid$(sResult, startChar + 1, cmdStart - startChar + 1)
+                                sResult = Mid$(sResult, startChar + 1, cmdEnd - startChar + 1)
 
                                 ' A TRIGGER payload must hold nine semicolon-separated fields in this
                                 ' order; fewer fields throw on indexing.
@@ -362,11 +362,11 @@ Public Class EVBEVELControllerClass
                             Case Else
                                 ' Headers such as "1 F": three characters ending in " F". The first
                                 ' character becomes the node only for EVBEVELType 2.
-                                If sTRX6.Length = 3 AndAlso sTRX6.Substring(1) = " F" Then
+                                If sHeader.Length = 3 AndAlso sHeader.Substring(1) = " F" Then
                                     Dim sNode As String = ""
 
                                     Dim ea As New EVBEVELTriggerEventArgs
-                                    sResult = Mid$(sResult, startChar + 1, cmdStart - startChar + 1)
+                                    sResult = Mid$(sResult, startChar + 1, cmdEnd - startChar + 1)
 
                                     sResult = sResult.Substring(3)
                                     If sResult.Length = 11 Then
@@ -376,7 +376,7 @@ Public Class EVBEVELControllerClass
                                     End If
 
                                     If My.Settings.EVBEVELType = 2 Then
-                                        sNode = sTRX6.Substring(0, 1)
+                                        sNode = sHeader.Substring(0, 1)
                                     End If
 
                                     With ea
@@ -396,7 +396,7 @@ Public Class EVBEVELControllerClass
                         End Select
                     Catch ex As Exception
                     End Try
-                    Me.Equipestatus = ralriviaChar
+                    Me.parseState = ralriviaChar
                     'STX, mais pas encore de ESC un peu après j'espère
                     If sDataBuffer.Length = 0 Then stillLooking = False
 
@@ -405,7 +405,7 @@ Public Class EVBEVELControllerClass
                     endchar = InStr(1, sDataBuffer, CR)
                     If endchar = 0 Then stillLooking = False : Exit Sub
                     sDataBuffer = Mid$(sDataBuffer, endchar + 1)
-                    Me.Equipestatus = ralriviaChar
+                    Me.parseState = ralriviaChar
                     If sDataBuffer.Length = 0 Then stillLooking = False
             End Select
         End While
